@@ -66,11 +66,11 @@ Public Class CustomInstaller
         End If
         If Not (appPath Is Nothing) Then
             If arg Is Nothing Then
-                Process.Start(String.Format("""{0}""", appPath))
+                Process.Start(appPath)
             Else
                 ' The argument is wrapped in quotes so a setup file path containing spaces
                 ' arrives as a single argument.
-                Process.Start(String.Format("""{0}""", appPath), String.Format("""{0}""", arg))
+                Process.Start(appPath, String.Format("""{0}""", arg))
             End If
         Else
             MessageBox.Show("Could not find app manager")

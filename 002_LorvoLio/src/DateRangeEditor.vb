@@ -46,6 +46,34 @@ Friend Class DateRangeEditor
   End Function
 
   ''' <summary>
+  ''' Fills From and To with the range whose caption was chosen. A week begins on the current
+  ''' culture's first day of the week.
+  ''' </summary>
+  Private Sub NamedRanges_Selected(ByVal Value As String) Handles NamedRanges.Selected
+    Dim datWeek As Date = Today.AddDays(-((7 + Today.DayOfWeek - _
+      Globalization.CultureInfo.CurrentCulture.DateTimeFormat.FirstDayOfWeek) Mod 7))
+
+    Select Case Value
+      Case Kernel.Strings.Text("Today")
+        StartDate.Date = Today
+        EndDate.Date = Today
+      Case Kernel.Strings.Text("Yesterday")
+        StartDate.Date = Today.AddDays(-1)
+        EndDate.Date = Today.AddDays(-1)
+      Case Kernel.Strings.Text("CurrentWeek")
+        StartDate.Date = datWeek
+        EndDate.Date = Today
+      Case Kernel.Strings.Text("LastWeek")
+        StartDate.Date = datWeek.AddDays(-7)
+        EndDate.Date = datWeek.AddDays(-1)
+      Case Kernel.Strings.Text("CurrentMonth") : SetMonth(Today)
+      Case Kernel.Strings.Text("LastMonth") : SetMonth(Today.AddMonths(-1))
+      Case Kernel.Strings.Text("CurrentYear") : SetYear(Today)
+      Case Kernel.Strings.Text("LastYear") : SetYear(Today.AddYears(-1))
+    End Select
+  End Sub
+
+  ''' <summary>
   ''' Spans from day one to the last day of the month, so a February in a leap year ends on day
   ''' 29. For the current month the end is today instead.
   ''' </summary>

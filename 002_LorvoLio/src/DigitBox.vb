@@ -11,6 +11,8 @@ Friend Class DigitBox
             .Location = New Point(Left, 0)
             .Size = New Size(Width, 20)
             .BackColor = Color.SeaShell
+            ' A tap leaves the focus where it was, as on the handheld.
+            .SetStyle(ControlStyles.Selectable, False)
         End With
     End Sub
 

@@ -12,6 +12,8 @@ Friend Class ImageButton
             .iImageOff = ImageOff
             .iImageOn = ImageOn
             .Size = .iImageOff.Size
+            ' A tap leaves the focus where it was, as on the handheld.
+            .SetStyle(ControlStyles.Selectable, False)
         End With
     End Sub
 
