@@ -1,8 +1,12 @@
 Imports LorvoLio
 
 Public Class DateRangeTests
+    ''' <summary>
+    ''' Chooses the named range Key, once its drop-down is seen as high as the date fields.
+    ''' </summary>
     Private Shared Sub Pick(ByVal Editor As Form, ByVal Key As String)
         Dim Ranges As ComboBox = Editor.Controls.OfType(Of ComboControl)().First().Controls.OfType(Of ComboBox)().First()
+        Assert.Equal(Editor.Controls.OfType(Of DateControl)().First().Height, Ranges.Parent.Height)
         Ranges.SelectedItem = Kernel.Strings.Text(Key)
     End Sub
 

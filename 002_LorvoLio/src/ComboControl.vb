@@ -24,7 +24,7 @@ Friend Class ComboControl
 
         With Me
             .Location = New Point(8, Top)
-            .Size = New Size(224, Height)
+            .Size = New Size(224, 20)
             .BackColor = Graphics.BackgroundColor
             With .Controls
                 .Add(Label)
