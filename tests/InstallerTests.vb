@@ -2,8 +2,8 @@ Imports System.IO
 Imports Microsoft.Win32
 
 ''' <summary>
-''' CustomInstaller, raised as installutil raises it, against the stand-in Application Manager built beside the tests, which logs
-''' the arguments it gets to CEAppMgr.log.
+''' CustomInstaller, raised as installutil raises it, against the stand-in Application Manager
+''' built beside the tests, which logs the arguments it gets to CEAppMgr.log.
 ''' </summary>
 Public Class InstallerTests
     Private Const Key As String = "Software\Microsoft\Windows\CurrentVersion\App Paths\CEAppMgr.exe"
