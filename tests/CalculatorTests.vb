@@ -31,11 +31,11 @@ Public Class CalculatorTests
     End Sub
 
     ''' <summary>
-    ''' What the amount box shows after Keys, on a new record's keypad.
+    ''' What the amount box shows after Keys, on the keypad of a new record or of the record Xml.
     ''' </summary>
-    Private Shared Function Shown(ByVal Keys As String) As String
+    Private Shared Function Shown(ByVal Keys As String, Optional ByVal Xml As String = "<C c='Rent'/>") As String
         Dim Document As New XmlDocument
-        Document.LoadXml("<C c='Rent'/>")
+        Document.LoadXml(Xml)
         Using Editor As New RecordEditor(Document.DocumentElement)
             Press(Editor.Controls.OfType(Of Calculator)().First(), Keys)
             Return Editor.Controls.OfType(Of NumericBox)().First().Value
@@ -46,6 +46,8 @@ Public Class CalculatorTests
     Public Sub StepsRunLeftToRightAndRoundToCents()
         Assert.Equal("20", Shown("2 + 3 * 4 ="))
         Assert.Equal("3.33", Shown("1 0 / 3 ="))
+        Assert.Equal("1", Shown("5 * 0 + 1 ="))
+        Assert.Equal("-1", Shown("+ 2 =", "<R d='" & Day(0) & "' a='-3'/>"))
     End Sub
 
     <Fact>

@@ -60,8 +60,15 @@ Public Class EditTests
     End Sub
 
     <Fact>
-    Public Sub DeleteAsksFirstWithNoAsTheDefault()
+    Public Sub DeleteAsksFirstWithNoAsTheDefaultAndTheMenuLeavesAnEmptyListAlone()
         Using Main As MainForm = Open(Sample())
+            Activate(Main.List, 1)
+            For Each Key As String In {"MenuEdit", "MenuDelete", "MenuHide", "MenuCut"}
+                Choose(Main.List, -1, Key)
+            Next
+            Assert.Equal(Kernel.Strings.Text("MenuCut"), Main.List.ContextMenu.MenuItems(3).Text)
+            Tap(Main, "Up")
+
             OnNextWindow(Sub(Question)
                              Assert.Equal(Kernel.Strings.Text("DeleteConfirmationText"), Field(Question, "msgbox_text"))
                              Assert.Equal(MessageBoxDefaultButton.Button2, Field(Question, "msgbox_default"))
@@ -77,22 +84,31 @@ Public Class EditTests
     End Sub
 
     <Fact>
-    Public Sub CutAndPasteMovesACategoryButNotIntoACategory()
+    Public Sub CutAndPasteMovesACategoryButNotIntoACategoryNorAGroupIntoItself()
         Using Main As MainForm = Open(Sample())
             Dim Refusal As String = Nothing
+            Dim Answer As Action(Of Form) = Sub(Message)
+                                                Refusal = Field(Message, "msgbox_text")
+                                                Message.DialogResult = DialogResult.OK
+                                            End Sub
             Choose(Main.List, 1, "MenuCut")
             Activate(Main.List, 0)
             Activate(Main.List, 0)
-            OnNextWindow(Sub(Message)
-                             Refusal = Field(Message, "msgbox_text")
-                             Message.DialogResult = DialogResult.OK
-                         End Sub)
+            OnNextWindow(Answer)
             Choose(Main.List, -1, "MenuPaste")
             Assert.Equal(Kernel.Strings.Text("CategoryIntoCategory"), Refusal)
 
             Tap(Main, "Up")
             Choose(Main.List, -1, "MenuPaste")
             Assert.Equal({"Rent|0|0", "Shop|2|12.5"}, Rows(Main.List))
+            Tap(Main, "Up")
+            Assert.Equal({"Food|2|12.5"}, Rows(Main.List))
+
+            Choose(Main.List, 0, "MenuCut")
+            Activate(Main.List, 0)
+            OnNextWindow(Answer)
+            Choose(Main.List, -1, "MenuPaste")
+            Assert.Equal(Kernel.Strings.Text("GroupIntoItself"), Refusal)
             Tap(Main, "Up")
             Assert.Equal({"Food|2|12.5"}, Rows(Main.List))
         End Using
@@ -105,6 +121,8 @@ Public Class EditTests
             Activate(Main.List, 0)
             Activate(Main.List, 0)
             Choose(Main.List, 0, "MenuCut")
+            OnNextWindow(Sub(Question) Question.DialogResult = DialogResult.Yes)
+            Choose(Main.List, 0, "MenuDelete")
             Tap(Main, "Up")
             OnNextWindow(Sub(Message)
                              Refusal = Field(Message, "msgbox_text")

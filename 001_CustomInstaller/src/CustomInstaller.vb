@@ -63,6 +63,7 @@ Public Class CustomInstaller
         Dim appManager As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\App Paths\CEAppMgr.exe")
         If Not (appManager Is Nothing) Then
             appPath = CStr(appManager.GetValue(""))
+            appManager.Close()
         End If
         If Not (appPath Is Nothing) Then
             If arg Is Nothing Then

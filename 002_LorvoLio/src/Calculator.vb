@@ -28,6 +28,8 @@ Friend Class Calculator
         System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
 
     Private strTemp As String = strZero
+    ' True once strTemp holds a typed or given entry, and False again after each step.
+    Private blnEntry As Boolean
     Private decResult As Decimal
 
     Friend Sub New(ByVal Location As Point)
@@ -55,7 +57,7 @@ Friend Class Calculator
 
             Attach(New ImageButton("0", .This("Zero Off"), .This("Zero On")), New Point(6, 84))
             Attach(New ImageButton(".", .This("Dot Off"), .This("Dot On")), New Point(32, 84))
-            Attach(New ImageButton("=", .This("Equal Off"), .This("Equal Off")), New Point(58, 84))
+            Attach(New ImageButton("=", .This("Equal Off"), .This("Equal On")), New Point(58, 84))
             Attach(New ImageButton("+", .This("Add Off"), .This("Add On")), New Point(84, 84))
             Attach(New ImageButton("Inverse", .This("Inverse Off"), .This("Inverse On")), New Point(110, 84))
         End With
@@ -77,6 +79,7 @@ Friend Class Calculator
     Friend WriteOnly Property Value() As String
         Set(ByVal Value As String)
             strTemp = Value
+            blnEntry = True
         End Set
     End Property
 
@@ -147,6 +150,7 @@ Friend Class Calculator
         ' ignored, but the entry is still shown again.
         If Len(strTemp) < 13 Then
 
+            blnEntry = True
             Select Case Value
                 Case "0", "1", "2", "3", "4", "5", "6", "7", "8", "9"
                     ' A lone "0" is replaced by the first digit rather than kept in front of
@@ -201,9 +205,10 @@ Friend Class Calculator
     Private Sub Evaluate()
 
         Dim dec As Decimal = Decimal.Parse(strTemp)
-        ' An entry of zero or less leaves the total and strTemp as they are. Because of this,
-        ' Divide never receives zero.
-        If dec <= 0D Then Exit Sub
+        ' With no entry since the last step the total is left as it is, so pressing operators
+        ' in a row changes only the pending operation. Dividing by an entry of zero fails into
+        ' the message below.
+        If Not blnEntry Then Exit Sub
 
         Try
             Select Case Method
@@ -222,6 +227,7 @@ Friend Class Calculator
             ' Clearing the entry makes the next digit start a new number. The total is rounded
             ' after every step, so 10 / 3 shows 3.33.
             strTemp = strZero
+            blnEntry = False
             decResult = Decimal.Round(decResult, 2)
             RaiseEvent Display(decResult.ToString)
 
@@ -229,6 +235,7 @@ Friend Class Calculator
             MessageBox.Show(Kernel.Strings.Text("Overflow"), Kernel.Strings.Text("Exception"), _
                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             strTemp = strZero
+            blnEntry = False
         End Try
 
     End Sub
@@ -254,6 +261,7 @@ Friend Class Calculator
         End Select
 
         strTemp = strZero
+        blnEntry = False
         decResult = Decimal.Round(decResult, 2)
         RaiseEvent Display(decResult.ToString)
 
@@ -262,7 +270,7 @@ Friend Class Calculator
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         ' The border is drawn one pixel inside the 140 by 114 size so that the right and
         ' bottom edges stay visible.
-        e.Graphics.DrawRectangle(New Pen(Color.Black), 0, 0, 139, 113)
+        e.Graphics.DrawRectangle(Pens.Black, 0, 0, 139, 113)
     End Sub
 
 End Class

@@ -36,9 +36,10 @@ Friend Class DigitBox
         With CreateGraphics()
             .Clear(BackColor)
             ' 19 is the fixed height of 20 minus one, so the bottom edge is visible.
-            .DrawRectangle(New Pen(Color.Black), 0, 0, Me.Width - 1, 19)
+            .DrawRectangle(Pens.Black, 0, 0, Me.Width - 1, 19)
             .DrawString(strValue, Graphics.CaptionFont, Graphics.CaptionBrush, _
                 Me.Width - CInt(.MeasureString(Me.strValue, Graphics.CaptionFont).Width) - 4, 3)
+            .Dispose()
         End With
 
     End Sub

@@ -60,6 +60,7 @@ Friend Class Header
         With CreateGraphics()
             .FillRectangle(Graphics.NotActiveBrush, 0, 38, 240, 21)
             .DrawString(strCaption, Graphics.CaptionFont, Graphics.CaptionBrush, 6, 41)
+            .Dispose()
         End With
     End Sub
 

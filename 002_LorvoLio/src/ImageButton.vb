@@ -31,12 +31,20 @@ Friend Class ImageButton
     ''' The pressed image is shown only while the stylus is down; Tap comes from OnClick.
     ''' </summary>
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
-        CreateGraphics.DrawImage(iImageOn, 0, 0)
+        With CreateGraphics()
+            .DrawImage(iImageOn, 0, 0)
+            .Dispose()
+        End With
     End Sub
 
     Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
         ' Skipped while Kernel is disposing, so nothing is drawn during shutdown.
-        If Not Kernel.Disposing Then CreateGraphics.DrawImage(iImageOff, 0, 0)
+        If Not Kernel.Disposing Then
+            With CreateGraphics()
+                .DrawImage(iImageOff, 0, 0)
+                .Dispose()
+            End With
+        End If
     End Sub
 
     Protected Overrides Sub OnClick(ByVal e As System.EventArgs)

@@ -166,15 +166,20 @@ Friend Class List
         ' The file is named after the "c" attribute and opened for appending in UTF-16, so
         ' repeated exports add to the same file.
         Dim StreamWriter As New System.IO.StreamWriter(Kernel.Path & strDevice & ".txt", True, System.Text.Encoding.Unicode)
-        StreamWriter.Write(strTempStream)
-        StreamWriter.Flush()
-        StreamWriter.Close()
+        Try
+            StreamWriter.Write(strTempStream)
+            StreamWriter.Flush()
+        Finally
+            StreamWriter.Close()
+        End Try
     End Sub
 
     Private Sub Menu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        ' The action applies to the focused row, not necessarily to every selected one.
+        ' The action applies to the focused row, not necessarily to every selected one. With no
+        ' focused row, as in an empty list, only Paste has something to act on.
         Dim Item As ListItem = DirectCast(FocusedItem, ListItem)
+        If Item Is Nothing And DirectCast(sender, MenuItem).Text <> Kernel.Strings.Text("MenuPaste") Then Exit Sub
 
         With DirectCast(sender, MenuItem)
             Select Case .Text
@@ -219,6 +224,11 @@ Friend Class List
                                 Windows.Forms.MessageBox.Show(Kernel.Strings.Text("GroupIntoCategory"), Kernel.Strings.Text("Exception"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                                 Exit Sub
                             End If
+                            ' Nor into itself or one of its own groups.
+                            If iXmlElement Is iMovingElement Or iMovingElement.CreateNavigator.IsDescendant(iXmlElement.CreateNavigator) Then
+                                Windows.Forms.MessageBox.Show(Kernel.Strings.Text("GroupIntoItself"), Kernel.Strings.Text("Exception"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                                Exit Sub
+                            End If
 
                         Case "C"
                             If iXmlElement.Name = "C" Then
@@ -234,9 +244,9 @@ Friend Class List
 
                     End Select
 
-                    ' The element is detached from its old parent before being added under the
-                    ' element now shown.
-                    iMovingElement.ParentNode.RemoveChild(iMovingElement)
+                    ' The element is detached from its old parent, if it was not deleted since the
+                    ' cut, before being added under the element now shown.
+                    If Not iMovingElement.ParentNode Is Nothing Then iMovingElement.ParentNode.RemoveChild(iMovingElement)
                     iXmlElement.AppendChild(iMovingElement)
 
                     iMovingElement = Nothing

@@ -37,6 +37,7 @@ Friend Class StatusBar
         With CreateGraphics()
             .FillRectangle(iBrush, 0, 1, 240, 21)
             .DrawString(strCaption, Graphics.CaptionFont, Graphics.CaptionBrush, 6, 4)
+            .Dispose()
         End With
     End Sub
 
