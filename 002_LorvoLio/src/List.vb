@@ -179,9 +179,9 @@ Friend Class List
         ' The action applies to the focused row, not necessarily to every selected one. With no
         ' focused row, as in an empty list, only Paste has something to act on.
         Dim Item As ListItem = DirectCast(FocusedItem, ListItem)
-        If Item Is Nothing And DirectCast(sender, MenuItem).Text <> Kernel.Strings.Text("MenuPaste") Then Exit Sub
 
         With DirectCast(sender, MenuItem)
+            If Item Is Nothing And .Text <> Kernel.Strings.Text("MenuPaste") Then Exit Sub
             Select Case .Text
                 Case Kernel.Strings.Text("MenuEdit")
                     RaiseEvent Edit(Item.XmlElement)
