@@ -13,13 +13,9 @@ Friend Class Resource
 
   Default Friend ReadOnly Property Item(ByVal Name As String) As Image
     Get
-      Return This(Name)
+      Return New Bitmap(GetType(Resource).Assembly.GetManifestResourceStream(strSet & "." & Name & ".png"))
     End Get
   End Property
-
-  Friend Function This(ByVal Name As String) As Image
-    Return New Bitmap(GetType(Resource).Assembly.GetManifestResourceStream(strSet & "." & Name & ".png"))
-  End Function
 
   Friend Function Text(ByVal Name As String) As String
     Return ResourceManager.GetString(Name)
