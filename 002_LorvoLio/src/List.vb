@@ -134,28 +134,26 @@ Friend Class List
     ''' heading with the "c" attribute and the date range.
     ''' </summary>
     Friend Sub Export()
-        Dim strDevice As String = iXmlElement.GetAttribute("c")
-        Dim strTempStream As String = Kernel.Strings.Text("StatisticsOn") & " '" & strDevice & "' (" & Constraint.StartDate.ToShortDateString & " - " & Constraint.EndDate.ToShortDateString & ")" & vbCrLf
+        Dim strCaption As String = iXmlElement.GetAttribute("c")
+        Dim strText As String = Kernel.Strings.Text("StatisticsOn") & " '" & strCaption & "' (" & Constraint.StartDate.ToShortDateString & " - " & Constraint.EndDate.ToShortDateString & ")" & vbCrLf
 
-        Dim ItemRow As ListItem
         Dim Item As ListItem
 
-        For Each ItemRow In Rows
-            Item = ItemRow
+        For Each Item In Rows
             With Item
                 Select Case .XmlElement.Name
                     Case "G"
                         ' Groups and categories give caption, record count and amount; records
                         ' give date, caption and amount instead.
-                        strTempStream = strTempStream & "GROUP" & vbTab & _
+                        strText = strText & "GROUP" & vbTab & _
                             .Caption & vbTab & .Records.ToString & vbTab & .Amount.ToString & _
                             vbCrLf
                     Case "C"
-                        strTempStream = strTempStream & "CATEGORY" & vbTab & _
+                        strText = strText & "CATEGORY" & vbTab & _
                             .Caption & vbTab & .Records.ToString & vbTab & .Amount.ToString & _
                             vbCrLf
                     Case "R"
-                        strTempStream = strTempStream & "RECORD" & vbTab & _
+                        strText = strText & "RECORD" & vbTab & _
                             .[Date].ToShortDateString & vbTab & .Caption & vbTab & .Amount.ToString & _
                             vbCrLf
 
@@ -165,9 +163,9 @@ Friend Class List
 
         ' The file is named after the "c" attribute and opened for appending in UTF-16, so
         ' repeated exports add to the same file.
-        Dim StreamWriter As New System.IO.StreamWriter(Kernel.Path & strDevice & ".txt", True, System.Text.Encoding.Unicode)
+        Dim StreamWriter As New System.IO.StreamWriter(Kernel.Path & strCaption & ".txt", True, System.Text.Encoding.Unicode)
         Try
-            StreamWriter.Write(strTempStream)
+            StreamWriter.Write(strText)
             StreamWriter.Flush()
         Finally
             StreamWriter.Close()
@@ -197,12 +195,12 @@ Friend Class List
                     End If
 
                 Case Kernel.Strings.Text("MenuHide")
-                    Dim strTempStream As String = Item.XmlElement.GetAttribute("p")
+                    Dim strPassword As String = Item.XmlElement.GetAttribute("p")
 
                     ' A missing or empty "p" attribute reads as an empty string and changes
                     ' nothing.
-                    If strTempStream <> Nothing Then
-                        Constraint.PasswordList.Remove(strTempStream)
+                    If strPassword <> Nothing Then
+                        Constraint.PasswordList.Remove(strPassword)
                         LoadObjects()
                     End If
 
@@ -213,9 +211,7 @@ Friend Class List
                     .Text = Kernel.Strings.Text("MenuPaste")
 
                 Case Kernel.Strings.Text("MenuPaste")
-                    Dim strTempStream As String = iMovingElement.Name
-
-                    Select Case strTempStream
+                    Select Case iMovingElement.Name
                         ' Groups and categories may not go into a category; records may only go
                         ' into one. A rejected paste keeps the cut element and the Paste caption.
                         Case "G" 'Может ли текущий объект содержать группы
