@@ -26,7 +26,7 @@ Public Class CustomInstaller
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
             If (Not (components) Is Nothing) Then
-                CType(components, IDisposable).Dispose()
+                components.Dispose()
             End If
         End If
         MyBase.Dispose(disposing)
