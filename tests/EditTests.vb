@@ -86,17 +86,10 @@ Public Class EditTests
     <Fact>
     Public Sub CutAndPasteMovesACategoryButNotIntoACategoryNorAGroupIntoItself()
         Using Main As MainForm = Open(Sample())
-            Dim Refusal As String = Nothing
-            Dim Answer As Action(Of Form) = Sub(Message)
-                                                Refusal = Field(Message, "msgbox_text")
-                                                Message.DialogResult = DialogResult.OK
-                                            End Sub
             Choose(Main.List, 1, "MenuCut")
             Activate(Main.List, 0)
             Activate(Main.List, 0)
-            OnNextWindow(Answer)
-            Choose(Main.List, -1, "MenuPaste")
-            Assert.Equal(Kernel.Strings.Text("CategoryIntoCategory"), Refusal)
+            Assert.Equal(Kernel.Strings.Text("CategoryIntoCategory"), MessageShownBy(Sub() Choose(Main.List, -1, "MenuPaste")))
 
             Tap(Main, "Up")
             Choose(Main.List, -1, "MenuPaste")
@@ -106,9 +99,7 @@ Public Class EditTests
 
             Choose(Main.List, 0, "MenuCut")
             Activate(Main.List, 0)
-            OnNextWindow(Answer)
-            Choose(Main.List, -1, "MenuPaste")
-            Assert.Equal(Kernel.Strings.Text("GroupIntoItself"), Refusal)
+            Assert.Equal(Kernel.Strings.Text("GroupIntoItself"), MessageShownBy(Sub() Choose(Main.List, -1, "MenuPaste")))
             Tap(Main, "Up")
             Assert.Equal({"Food|2|12.5"}, Rows(Main.List))
         End Using
@@ -117,19 +108,13 @@ Public Class EditTests
     <Fact>
     Public Sub CutAndPasteMovesARecordOnlyIntoACategory()
         Using Main As MainForm = Open(Sample())
-            Dim Refusal As String = Nothing
             Activate(Main.List, 0)
             Activate(Main.List, 0)
             Choose(Main.List, 0, "MenuCut")
             OnNextWindow(Sub(Question) Question.DialogResult = DialogResult.Yes)
             Choose(Main.List, 0, "MenuDelete")
             Tap(Main, "Up")
-            OnNextWindow(Sub(Message)
-                             Refusal = Field(Message, "msgbox_text")
-                             Message.DialogResult = DialogResult.OK
-                         End Sub)
-            Choose(Main.List, -1, "MenuPaste")
-            Assert.Equal(Kernel.Strings.Text("RecordOutsideCategory"), Refusal)
+            Assert.Equal(Kernel.Strings.Text("RecordOutsideCategory"), MessageShownBy(Sub() Choose(Main.List, -1, "MenuPaste")))
 
             Tap(Main, "Up")
             Activate(Main.List, 1)

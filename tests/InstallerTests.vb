@@ -41,15 +41,10 @@ Public Class InstallerTests
 
     <Fact>
     Public Sub WithoutTheKeyTheUserIsTold()
-        Dim Message As String = Nothing
         Registry.LocalMachine.DeleteSubKeyTree(Key, False)
-        OnNextWindow(Sub(Box)
-                         Message = Field(Box, "msgbox_text")
-                         Box.DialogResult = DialogResult.OK
-                     End Sub)
         Using Installer As New CustomInstaller.CustomInstaller
-            Raise(Installer, "OnAfterInstall", New Hashtable)
+            Assert.Equal("Could not find app manager", _
+                MessageShownBy(Sub() Raise(Installer, "OnAfterInstall", New Hashtable)))
         End Using
-        Assert.Equal("Could not find app manager", Message)
     End Sub
 End Class

@@ -81,6 +81,19 @@ Friend Module Ui
         Timer.Start()
     End Sub
 
+    ''' <summary>
+    ''' The text of the message box that Action shows, which is answered with OK.
+    ''' </summary>
+    Friend Function MessageShownBy(ByVal Action As Action) As String
+        Dim Text As String = Nothing
+        OnNextWindow(Sub(Box)
+                         Text = Field(Box, "msgbox_text")
+                         Box.DialogResult = DialogResult.OK
+                     End Sub)
+        Action()
+        Return Text
+    End Function
+
     Private Sub Rethrow()
         Dim Exception As Exception = Failure
         Failure = Nothing
