@@ -240,9 +240,8 @@ Friend Class List
 
                     End Select
 
-                    ' The element is detached from its old parent, if it was not deleted since the
-                    ' cut, before being added under the element now shown.
-                    If Not iMovingElement.ParentNode Is Nothing Then iMovingElement.ParentNode.RemoveChild(iMovingElement)
+                    ' AppendChild detaches the element from its old parent, if it was not deleted
+                    ' since the cut, before adding it under the element now shown.
                     iXmlElement.AppendChild(iMovingElement)
 
                     iMovingElement = Nothing
